@@ -192,7 +192,8 @@ Public Class frmBorrowLicense
     Private Sub btnReturn_Click(sender As Object, e As EventArgs) Handles btnReturn.Click
 
         For Each item In appList.CheckedItems
-            Dim prodName As String = item
+            ' A borrowed row reads "Name - BORROWED"; its app is found by the name alone.
+            Dim prodName As String = Replace(item, " - BORROWED", "")
             Dim featCode As String = getFeatCode(prodName)
             ' Rows without a known feature code are skipped.
             If (getFeatCode(prodName) <> "<NONE>") Then

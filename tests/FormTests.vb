@@ -99,4 +99,68 @@ Public Class FormTests
         Assert.Equal({"Alpha Tools", "Beta Tools", "Gamma Tools - BORROWED"}, Rows())
     End Sub
 
+    <Fact>
+    Public Sub ReturnRunsLmborrowReturnForBorrowedRow()
+        Borrow("borrow-ALPHA-1")
+        OpenForm(ProgramData + "Alpha.bundle")
+        form.appList.SetItemChecked(0, True)
+
+        form.btnReturn.PerformClick()
+
+        Assert.Contains("-return ALPHA", frmBorrowLicense.strg)
+    End Sub
+
+    <Fact>
+    Public Sub BorrowStopsAtRefusedCheckout()
+        OpenForm(ProgramData + "Alpha.bundle")
+        form.appList.SetItemChecked(0, True)
+
+        Dim box As String = ClickAndReadBox(form.btnBorrow)
+
+        Assert.NotEqual(0, frmBorrowLicense.stat)
+        Assert.StartsWith("ERROR: 3", box)
+        Assert.EndsWith("Status: " & frmBorrowLicense.stat, box)
+        Assert.Contains("feature ALPHA cannot be checked out", frmBorrowLicense.resMsg)
+        Assert.DoesNotContain("FLEXRTC", frmBorrowLicense.strg)
+    End Sub
+
+    <Fact>
+    Public Sub BorrowCountsAlreadyBorrowedRowsAndLoadsListAgain()
+        Borrow("borrow-GAMMA-1")
+        OpenForm(ProgramData + "Alpha.bundle", ProgramData + "Gamma.bundle")
+        form.appList.SetItemChecked(1, True)
+        borrowKey.DeleteValue("borrow-GAMMA-1")
+
+        Assert.Equal("Licenses already borrowed for 1 app(s).", ClickAndReadBox(form.btnBorrow))
+        Assert.Equal({"Alpha Tools", "Gamma Tools"}, Rows())
+    End Sub
+
+    <Fact>
+    Public Sub CalendarDayShowsInLabel()
+        OpenForm()
+
+        form.MonthCalendar1.SetDate(New Date(2027, 1, 15))
+
+        Assert.Equal("Jan-15-2027", form.lblDate.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SelectAllChecksEveryRowAndClearAllUnchecksThem()
+        OpenForm(ProgramData + "Alpha.bundle", ProgramData + "Gamma.bundle")
+
+        form.btnSelectAll.PerformClick()
+        Assert.Equal(2, form.appList.CheckedItems.Count)
+        form.btnClear.PerformClick()
+        Assert.Equal(0, form.appList.CheckedItems.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CloseClosesTheWindow()
+        OpenForm()
+
+        form.btnClose.PerformClick()
+
+        Assert.True(form.IsDisposed)
+    End Sub
+
 End Class
