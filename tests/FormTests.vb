@@ -55,7 +55,8 @@ Public Class FormTests
         Return form.appList.Items.Cast(Of String).ToArray()
     End Function
 
-    ' MsgBox is modal: a timer started before the click ticks inside it, reads the box and closes it.
+    ' MsgBox is modal: a timer started before the click ticks inside it, reads the box (Mono's message
+    ' box keeps its text in msgbox_text) and closes it.
     Private Function ClickAndReadBox(button As Button) As String
         Dim text As String = Nothing
         Dim timer As New Timer With {.Interval = 100}
