@@ -69,7 +69,7 @@ Public Class frmBorrowLicense
     End Sub
 
     Private Sub MonthCalendar1_DateChanged(sender As Object, e As DateRangeEventArgs) Handles MonthCalendar1.DateChanged
-        Me.lblDate.Text = monthCalendar1.SelectionStart.ToString("MMM-dd-yyyy")
+        Me.lblDate.Text = MonthCalendar1.SelectionStart.ToString("MMM-dd-yyyy")
     End Sub
 
     Private Sub btnBorrow_Click(sender As Object, e As EventArgs) Handles btnBorrow.Click
@@ -77,7 +77,7 @@ Public Class frmBorrowLicense
         ' lmborrow expects day, abbreviated month and four-digit year in that order; the month
         ' name follows the current culture. MaxSelectionCount is 1, so SelectionStart is the
         ' single chosen day.
-        Dim borrowDate As String = monthCalendar1.SelectionStart.ToString("dd-MMM-yyyy")
+        Dim borrowDate As String = MonthCalendar1.SelectionStart.ToString("dd-MMM-yyyy")
         selDate = borrowDate
         Dim borrowedAlready As New List(Of String)
         ' First pass checks out every selected feature before any borrow command runs; a single
