@@ -196,7 +196,7 @@ Public Class frmBorrowLicense
             Dim prodName As String = Replace(item, " - BORROWED", "")
             Dim featCode As String = getFeatCode(prodName)
             ' Rows without a known feature code are skipped.
-            If (getFeatCode(prodName) <> "<NONE>") Then
+            If (featCode <> "<NONE>") Then
                 returnBorrowedLicenses(featCode)
             End If
 
